@@ -23,7 +23,8 @@ Module iniset
                 lipstr = Space(10000)
                 ' The return value is the number of characters copied, so Left drops the unused
                 ' buffer. Entries are separated by Chr(0).
-                liping = Left(lipstr, GetPrivateProfileSection(isGroupname, lipstr, Len(lipstr), inifilename)) '读全部
+                liping = GetPrivateProfileSection(isGroupname, lipstr, Len(lipstr), inifilename)
+                liping = Left(lipstr, liping) '读全部
                 isback = Menu_ppt.allhuan(CStr(liping))
                 If isback = "" Then isback = isDate '如果读空，则传入缺省值
             Case "write" '写键值

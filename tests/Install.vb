@@ -22,11 +22,10 @@ Public Class Install
         Next
         Environment.SetEnvironmentVariable("WSCRIPT_REGISTRY", Folder & "registry.txt")
         Registry.RegWrite(Key & "pathget", Folder)
-        ' The add-in's module keeps its values from one load to the next, as it does in one PowerPoint session.
-        checkvalue = Nothing
-        aaa = False
-        EndEvent = 0
-        lastpage = 0
+        ' Each test starts as a fresh PowerPoint process does, with the add-in's module at its initial values.
+        For Each field In GetType(Menu_ppt).GetFields().Where(Function(f) Not f.IsLiteral)
+            field.SetValue(Nothing, If(field.FieldType.IsValueType, Activator.CreateInstance(field.FieldType), Nothing))
+        Next
     End Sub
 
     Public Function Start(Optional ByVal version As String = "16.0") As Host
@@ -61,6 +60,7 @@ Public Class Install
     Public Sub RunClock()
         File.Copy("/bin/sleep", Folder & "pptclock.exe", True)
         clock = Process.Start(Folder & "pptclock.exe", "60")
+        Threading.Thread.Sleep(300)
     End Sub
 
     Private Declare Function creat Lib "libc" (<MarshalAs(UnmanagedType.LPStr)> ByVal path As String, ByVal mode As Integer) As Integer
@@ -84,7 +84,7 @@ Public Class Install
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Form IsNot Nothing Then Host.Close()
+        Host?.Close()
         If clock IsNot Nothing Then clock.Kill()
         Directory.Delete(Folder, True)
     End Sub
