@@ -89,7 +89,7 @@ Public Class Frm_tixing
                 If Not aaa And Minutes > 2 Then Minutes = 2
                 Seconds = Second(Menu_ppt.Time_all) 'Seconds属性
                 Lab_Time = TimeSerial(Hours, Minutes, Seconds) 'Lab_Time是我全局定义的
-                Label2.Text = Format(Lab_Time, "hh") & ":" & Format(Lab_Time, "nn") & ":" & Format(Lab_Time, "ss")
+                Label2.Text = Format(Lab_Time, "HH") & ":" & Format(Lab_Time, "mm") & ":" & Format(Lab_Time, "ss")
                 Sh = CreateObject("WSCRIPT.SHELL") '创建一个shell对象
                 ' Clearing EndEventclose and EndEventfour starts a new run with no end message
                 ' shown yet.
@@ -132,7 +132,7 @@ Public Class Frm_tixing
             Exit Sub
         End If
         Lab_Time = DateAdd("s", -1, Lab_Time)
-        Label2.Text = Format(Lab_Time, "hh") & ":" & Format(Lab_Time, "nn") & ":" & Format(Lab_Time, "ss")
+        Label2.Text = Format(Lab_Time, "HH") & ":" & Format(Lab_Time, "mm") & ":" & Format(Lab_Time, "ss")
         pptfilepath = Menu_ppt.pathget()
         timefilpath = pptfilepath + "TimeData.db"
 
