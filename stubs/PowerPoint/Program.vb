@@ -8,7 +8,7 @@ Module Program
     Sub Main(ByVal args() As String)
         Dim host As New Host(If(args.Length > 0, args(0), "16.0"))
         AddHandler host.Application.Acted, AddressOf Console.WriteLine
-        AddHandler host.MessageShown, Sub(text) Console.WriteLine("message " & text)
+        AddHandler host.MessageShown, Sub(text) Console.WriteLine("message " & text.Replace(vbCr, " "))
         Dim ui As New WindowsFormsSynchronizationContext()
         Dim reader As New Thread(
             Sub()
