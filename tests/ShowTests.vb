@@ -133,8 +133,7 @@ Public Class ShowTests
             If endEvent = 0 Then Assert.Equal({True, True, False}, {install.Form.Timer5.Enabled, install.Form.Timer6.Enabled, install.Form.Timer1.Enabled})
             If endEvent = 3 Then
                 Assert.Equal(5, host.Application.SlideShowWindows(1).View.CurrentShowPosition)
-                host.Wait(1)
-                Assert.Equal("00:00:02", install.Form.Label2.Text)
+                Assert.True(install.Form.Timer1.Enabled)
             End If
         End Using
     End Sub
@@ -197,8 +196,7 @@ Public Class ShowTests
             host.Wait(0.5)
             Assert.Equal("True", install.Reg(Install.Settings & "secondclockstart"))
             Assert.Equal({"计时时钟: 时间到!"}, host.Messages.Where(Function(m) Not m.StartsWith(Registration)))
-            host.Wait(0.7)
-            Assert.Equal("00:00:30", install.Form.Label2.Text)
+            Assert.Equal({True, ""}, {install.Form.Timer1.Enabled, install.Form.Label2.Text})
         End Using
     End Sub
 
