@@ -30,6 +30,7 @@ Public Class Install
 
     Public Function Start(Optional ByVal version As String = "16.0") As Host
         Host = New Host(version, closesMessages:=True)
+        Host.Load()
         Return Host
     End Function
 

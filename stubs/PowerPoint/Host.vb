@@ -1,5 +1,5 @@
 ' Stand-in for PowerPoint: the host's part in loading and running the add-in, and no more. It makes the Application
-' with its command bars, creates ThisAddIn as VSTO does, runs it to Startup and loads its ribbons, and carries out
+' with its command bars, creates ThisAddIn as VSTO does, runs it to Startup and loads its ribbons (Load), and carries out
 ' what a user of PowerPoint does. It also watches for the add-in's message boxes, so that a user can close them.
 Imports System.Reflection
 Imports Microsoft.Office.Core
@@ -12,7 +12,7 @@ Public Class Host
 
     Public ReadOnly Application As PowerPoint.Application
     Public ReadOnly AddIn As ThisAddIn
-    Public ReadOnly Ribbons As RibbonBase()
+    Public Ribbons As RibbonBase()
     ''' <summary>Each message box the add-in has shown, as "caption: text".</summary>
     Public ReadOnly Messages As New List(Of String)
     ''' <summary>When set, each message box is closed as soon as it has been seen, as a user closes it.</summary>
@@ -26,6 +26,10 @@ Public Class Host
         Me.ClosesMessages = closesMessages
         Application = New PowerPoint.Application(version, "Standard", "Slide Show", "Formatting")
         AddIn = New ThisAddIn(New Microsoft.Office.Tools.Factory, Me)
+    End Sub
+
+    ''' <summary>PowerPoint loads the add-in: runs it to Startup, then loads its ribbons.</summary>
+    Public Sub Load()
         AddIn.RunStartup()
         Ribbons = AddIn.CreateRibbonObjects()
         For Each ribbon In Ribbons
@@ -84,6 +88,7 @@ Public Class Host
     End Sub
 
     Public Sub CloseMessages()
+        watcher_Tick(Nothing, EventArgs.Empty) ' a box that the watcher has not seen yet is reported before it closes
         For Each box In OpenMessageBoxes()
             box.Close()
         Next

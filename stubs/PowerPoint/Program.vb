@@ -10,6 +10,8 @@ Module Program
         AddHandler host.Application.Acted, AddressOf Console.WriteLine
         AddHandler host.MessageShown, Sub(text) Console.WriteLine("message " & text.Replace(vbCr, " "))
         Dim ui As New WindowsFormsSynchronizationContext()
+        ' The add-in is loaded in the message loop, with commands read, so that a box it shows at Startup can be closed.
+        ui.Post(Sub() host.Load(), Nothing)
         Dim reader As New Thread(
             Sub()
                 Dim line = Console.ReadLine()
@@ -28,7 +30,14 @@ Module Program
                     End If
                     line = Console.ReadLine()
                 Loop
-                ui.Post(Sub() Application.Exit(), Nothing)
+                ' A message box's own loop takes the quit that Exit posts while the box is open or closing, so
+                ' it is posted again until PowerPoint's loop has taken it too.
+                Dim quit As SendOrPostCallback = Nothing
+                quit = Sub()
+                           Application.Exit()
+                           ui.Post(quit, Nothing)
+                       End Sub
+                ui.Post(quit, Nothing)
             End Sub) With {.IsBackground = True}
         reader.Start()
         Application.Run()
