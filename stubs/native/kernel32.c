@@ -138,7 +138,7 @@ int WritePrivateProfileStringA(const char *section, const char *key, const char 
 }
 
 /* Copies the section's entries, each closed by a NUL, the whole closed by a second NUL; returns the length without the last. */
-long GetPrivateProfileSectionA(const char *section, char *buffer, long size, const char *file) {
+int GetPrivateProfileSectionA(const char *section, char *buffer, int size, const char *file) {
     Lines lines = load(file);
     int end, start = find_section(&lines, section, &end);
     long length = 0;
