@@ -64,14 +64,14 @@ Public Class Ribbon1
                 Shell("taskkill /f /im PPT时钟设置.exe", AppWinStyle.Hide)
                 ' Gives the killed process time to exit before it is started again.
                 Threading.Thread.Sleep(300)
-                Dim result As Integer = ShellExecute(0, "Open", bin_pathp1 + "PPT时钟设置.exe", "", "", 1)
+                Dim result As Integer = ShellExecute(0, "Open", bin_pathp1 + "PPT时钟设置.exe", "", "", SW_SHOWNORMAL)
                 ' ShellExecute returns 32 or less on failure, so Shell is used as a second
                 ' attempt.
                 If result <= 32 Then
                     Shell(bin_pathp1 & "PPT时钟设置.exe", AppWinStyle.NormalNoFocus)
                 End If
             Else
-                Dim result As Integer = ShellExecute(0, "Open", bin_pathp1 + "PPT时钟设置.exe", "", "", 1)
+                Dim result As Integer = ShellExecute(0, "Open", bin_pathp1 + "PPT时钟设置.exe", "", "", SW_SHOWNORMAL)
                 If result <= 32 Then
                     Shell(bin_pathp1 & "PPT时钟设置.exe", AppWinStyle.NormalNoFocus)
                 End If

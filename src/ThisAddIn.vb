@@ -204,10 +204,10 @@ Public NotInheritable Class ThisAddIn
             Dim fileSize As Integer
             fileSize = FileLen(exePath)
             If fileSize = getfilesize("left") Then
-                ' ShellExecute returns 32 or less on failure, so Shell is then tried with style 4,
-                ' a normal window that does not take focus.
-                shellResult = ShellExecute(0, "Open", pathStr + "pptclock.exe", "", "", 1)
-                If shellResult <= 32 Then Shell(pathStr + "pptclock.exe", 4, 0)
+                ' ShellExecute returns 32 or less on failure, so Shell is then tried with a normal
+                ' window that does not take focus.
+                shellResult = ShellExecute(0, "Open", pathStr + "pptclock.exe", "", "", SW_SHOWNORMAL)
+                If shellResult <= 32 Then Shell(pathStr + "pptclock.exe", AppWinStyle.NormalNoFocus)
             End If
             ' After a launch attempt the start is treated as a single show window, whatever count
             ' was read at the top.
