@@ -91,10 +91,8 @@ Friend Module Menu_ppt
                 ' The clock is launched only when the exe length equals the value
                 ' getfilesize("left") derives. Otherwise only the warning is shown.
                 If FLen = getfilesize("left") Then
-                    Dim hwndouble As Integer, astr As String, errors As Integer
-                    hwndouble = 0
-                    astr = "Open" : filename = pathgetvalue & "pptclock.exe" : pptclcok = "" : errors = 0
-                    errors = ShellExecute(hwndouble, astr, filename, pptclcok, "", SW_SHOWNORMAL)
+                    Dim errors As Integer
+                    errors = ShellExecute(0, "Open", FPath, "", "", SW_SHOWNORMAL)
                     ' ShellExecute returns 32 or less on failure, and Shell is then tried instead.
                     If errors <= 32 Then
                         Shell(pathgetvalue & "pptclock.exe", AppWinStyle.NormalNoFocus)
@@ -121,7 +119,7 @@ Friend Module Menu_ppt
         On Error Resume Next
         Dim pathgetvalue As String
         Dim FPath As String, FLen As Integer
-        Dim hwndouble As Integer, astr As String, filename As String, pptclock As String, errors As Integer
+        Dim filename As String, errors As Integer
         Dim i As Integer, newbar As String
         ' Clears earlier copies so that adding the item again does not duplicate it.
         delright_menu()
@@ -130,15 +128,13 @@ Friend Module Menu_ppt
         '创建菜单
         For i = 1 To 95
             '遍历所有控件栏并查找出“Slide Show”菜单
-            newbar = pptAppl.CommandBars(i).Name.ToString
+            newbar = pptAppl.CommandBars(i).Name
             ' Matched by the English bar name. Every bar with this name gets a button, and
             ' ButtonEvent stays tied to the last one.
             Select Case newbar
                 Case "Slide Show"
-                    Dim barindex As Integer
-                    barindex = i
                     ' Before:=1 puts the item at the top of the menu.
-                    NewButton = CType(pptAppl.CommandBars(barindex).Controls.Add(Office.MsoControlType.msoControlButton, , , 1), Office.CommandBarButton) '可以添加命令按钮或下拉菜单
+                    NewButton = CType(pptAppl.CommandBars(i).Controls.Add(Office.MsoControlType.msoControlButton, , , 1), Office.CommandBarButton) '可以添加命令按钮或下拉菜单
                     With NewButton
                         .Caption = "显示计时时钟"
                         .FaceId = 33
@@ -153,9 +149,7 @@ Friend Module Menu_ppt
         pathgetvalue = pathget()
         filename = pathgetvalue & "pptclock.exe" : FPath = filename : FLen = FileLen(FPath)
         If FLen = getfilesize("left") Then
-            hwndouble = 0
-            astr = "Open" : filename = pathgetvalue & "pptclock.exe" : pptclock = "" : errors = 0
-            errors = ShellExecute(hwndouble, astr, filename, pptclock, "", SW_SHOWNORMAL)
+            errors = ShellExecute(0, "Open", filename, "", "", SW_SHOWNORMAL)
             If errors <= 32 Then
                 Shell(pathgetvalue & "pptclock.exe", AppWinStyle.NormalNoFocus)
             End If

@@ -45,7 +45,7 @@ Public Class Ribbon1
         wshl = Nothing
         ' A stored version below this add-in's major version means the settings program must be
         ' run once before it can be launched here.
-        If autocktime < My.Application.Info.Version.Major.ToString() Then MsgBoxEx(0, "请运行一次PPT时钟设置.exe完成安装", "提示", MsgBoxStyle.OkOnly, 1, 1500) : Exit Sub
+        If autocktime < My.Application.Info.Version.Major Then MsgBoxEx(0, "请运行一次PPT时钟设置.exe完成安装", "提示", MsgBoxStyle.OkOnly, 1, 1500) : Exit Sub
         Dim bintime As Integer
         Dim pathp1 As String
         Dim fp1 As String
@@ -86,8 +86,7 @@ Public Class Ribbon1
         ' An empty value gets a 12-character default; only the first character is replaced and the
         ' other 11 are kept, e.g. unchecking "111100000010" gives "011100000010".
         If checkvalue = "" Then checkvalue = "111100000010"
-        Dim cbvalue As Boolean = CheckBox1.Checked
-        If cbvalue.ToString Then
+        If CheckBox1.Checked Then
             checkvalue = "1" & Right(checkvalue, 11)
         Else
             checkvalue = "0" & Right(checkvalue, 11)
@@ -100,8 +99,7 @@ Public Class Ribbon1
         On Error Resume Next
         Dim wshl As Object = CreateObject("WSCRIPT.SHELL")
         meeting = wshl.RegRead("HKEY_CURRENT_USER\PPTandtime\meeting")
-        Dim cbvalue As Boolean = CheckBox2.Checked
-        If cbvalue.ToString Then
+        If CheckBox2.Checked Then
             meeting = 1
         Else
             meeting = 0
@@ -116,8 +114,7 @@ Public Class Ribbon1
         Dim wshl As Object = CreateObject("WSCRIPT.SHELL")
         Dim keyvalue As Integer
         keyvalue = wshl.RegRead("HKEY_CURRENT_USER\PPTandtime\HideTaskbar")
-        Dim cbvalue As Boolean = CheckBox3.Checked
-        If cbvalue.ToString Then
+        If CheckBox3.Checked Then
             keyvalue = 1
         Else
             keyvalue = 0

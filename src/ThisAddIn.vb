@@ -262,9 +262,8 @@ Public NotInheritable Class ThisAddIn
         mdb = CreateObject("WSCRIPT.SHELL")
         mdb.RegWrite("HKEY_CURRENT_USER\PPTandtime\pptname", pptAppl.ActivePresentation.Name, "REG_SZ")
         mdb = Nothing
-        Dim pptnumpd As Integer = 1
         mdb = CreateObject("WSCRIPT.SHELL")
-        mdb.RegWrite("HKEY_CURRENT_USER\PPTandtime\exitpptpd", pptnumpd, "REG_DWORD")
+        mdb.RegWrite("HKEY_CURRENT_USER\PPTandtime\exitpptpd", 1, "REG_DWORD")
         mdb = Nothing
         ' timershow is reset to False in both TimeData.db and the registry, so both stores agree
         ' at show start.
