@@ -15,7 +15,7 @@ Public Class Frm_tixing
     ''' <summary>
     ''' True once the end message has been shown for this run.
     ''' </summary>
-    Private EndEventfour As Boolean
+    Private EndEventshown As Boolean
 
     Private Sub Frm_tixing_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '这里是关键，使用API函数注册一个系统热键ID以避免和他人的冲突，modifier设置为0，表示不用跟其他的键组合。
@@ -26,7 +26,7 @@ Public Class Frm_tixing
         If R = False Then MsgBox("注册热键F2失败，请在时钟上右键单击选择暂停计时/开始计时命令")
         ' 00:02:35 equals 155 seconds in datatoint, the same reset value Timer2 uses.
         Lab_Time = #12:02:35 AM#
-        EndEventfour = False
+        EndEventshown = False
     End Sub
 
     Private Sub Frm_tixing_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
@@ -91,11 +91,11 @@ Public Class Frm_tixing
                 Lab_Time = TimeSerial(Hours, Minutes, Seconds) 'Lab_Time是我全局定义的
                 Label2.Text = Format(Lab_Time, "HH") & ":" & Format(Lab_Time, "mm") & ":" & Format(Lab_Time, "ss")
                 Sh = CreateObject("WSCRIPT.SHELL") '创建一个shell对象
-                ' Clearing EndEventclose and EndEventfour starts a new run with no end message
+                ' Clearing EndEventclose and EndEventshown starts a new run with no end message
                 ' shown yet.
                 Sh.RegDelete("HKEY_CURRENT_USER\PPTandtime\EndEventclose")
                 Sh = Nothing
-                EndEventfour = False
+                EndEventshown = False
                 Timer2.Enabled = True
                 Timer6.Enabled = True '中途刷新加载滚动时间
                 Label4.Text = "0"
@@ -177,7 +177,7 @@ Public Class Frm_tixing
             Timer1.Enabled = False
             Lab_Time = #12:02:35 AM#
             Totaltime = 155
-            EndEventfour = True
+            EndEventshown = True
         End If
 
         pptfilepath = Menu_ppt.pathget()
@@ -269,7 +269,7 @@ Public Class Frm_tixing
                         ' "0").
                         If Mid(checkvalue, 11, 1) = "1" And Label4.Text = "0" Then
                             MsgBox(tellShowtext, vbInformation, textabout)
-                            EndEventfour = True
+                            EndEventshown = True
                             Sh = CreateObject("WSCRIPT.SHELL") '创建一个shell对象
                             Sh.RegWrite("HKEY_CURRENT_USER\PPTandtime\EndEventclose", CStr(True), "REG_SZ")
                         End If
@@ -456,9 +456,9 @@ Public Class Frm_tixing
             ' "1" tells Timer2's case 3 that the end message was already handled here, so it is
             ' not shown twice.
             Label4.Text = "1"
-            If Mid(checkvalue, 11, 1) = "1" And Not EndEventfour Then
+            If Mid(checkvalue, 11, 1) = "1" And Not EndEventshown Then
                 MsgBox(tellShowtext, vbInformation, textabout)
-                EndEventfour = True
+                EndEventshown = True
                 Sh = CreateObject("WSCRIPT.SHELL") '创建一个shell对象
                 Sh.RegWrite("HKEY_CURRENT_USER\PPTandtime\EndEventclose", CStr(True), "REG_SZ")
             End If

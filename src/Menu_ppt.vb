@@ -12,7 +12,7 @@ Friend Module Menu_ppt
     ''' MessageBoxTimeoutA closes the box by itself after dwTimeout milliseconds, so 1200 keeps the
     ''' notice up for 1.2 seconds.
     ''' </summary>
-    Public Declare Function MsgBoxEx Lib "user32" Alias "MessageBoxTimeoutA" (ByVal hwnd As Integer, ByVal lpText As String, ByVal lpCaption As String, ByVal wType As MsgBoxStyle, ByVal wlange As Integer, ByVal dwTimeout As Integer) As Integer
+    Public Declare Function MsgBoxEx Lib "user32" Alias "MessageBoxTimeoutA" (ByVal hwnd As Integer, ByVal lpText As String, ByVal lpCaption As String, ByVal wType As MsgBoxStyle, ByVal wLanguageId As Integer, ByVal dwTimeout As Integer) As Integer
     Public Const SW_SHOWNORMAL = 1
     Public Declare Function CreateFile Lib "kernel32" Alias "CreateFileA" (ByVal lpFileName As String, ByVal dwDesiredAccess As Integer, ByVal dwShareMode As Integer, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpSecurityAttributes As String, ByVal dwCreationDisposition As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal hTemplateFile As Integer) As Integer
     Public Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Integer) As Integer
